@@ -2,7 +2,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
 #Region " 変数の定義"
-    Dim Ch_0() As String '長年ファイル内容 （Nen_Heisei_H篩１対１に対応）1行の内容 :17:データ
+    Dim Ch_0(0) As String '長年ファイル内容 （Nen_Heisei_H篩１対１に対応）1行の内容 :17:データ
 
     Dim Pick_Up() As Long '出題番号に：serial番号：出題番号
     Dim Pick_St() As String '出題リストの問題番号
@@ -12,6 +12,16 @@ Partial Public Class Form1
     Dim Pick_Hed As String '出題結果の先頭行
     Dim LBc_03() As String '一覧の選択状態 "On" & "Off"
     Const G_3_W As Integer = 460
+    Dim ID_Ver As String
+    Dim ID_Siki As String
+    Dim CM_00_HTML As String
+    Dim CM_03_HTML As String
+    Dim Kou_0() As String 'バナーのページ ひとつに3つ
+    Dim c_Time(2) As Long
+    Dim Nendo As Long
+    Dim Nendo_Size As Long
+    Private Const KN_Otu_ID = "KN_Otu_600"
+    Private Const Taku_Otu_ID = "TA_Otu_751"
 
     Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
     Friend WithEvents ListBox3 As System.Windows.Forms.ListBox
@@ -288,6 +298,18 @@ Partial Public Class Form1
         Debug.Print(W_time)
         Return W_time
     End Function
+#End Region
+
+
+#Region "乱数並べ替え"
+    Private Sub c_Rnd_St(ByVal a_St() As String)
+        Dim W_rnd As New Random : Dim W_i, W_j As Long : Dim W_s As String
+        ' Fisher-Yates: each slot from the top down swaps with a random slot at or below it.
+        For W_i = UBound(a_St) To 1 Step -1
+            W_j = W_rnd.Next(0, W_i + 1)
+            W_s = a_St(W_i) : a_St(W_i) = a_St(W_j) : a_St(W_j) = W_s
+        Next W_i
+    End Sub
 #End Region
 
 

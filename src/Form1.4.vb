@@ -1,7 +1,7 @@
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Dim Time_R() As Long
+    Dim Time_R(0) As Long
     Dim Ty As Long
     Dim Pick_Up_No As Long
     Dim CM_02_HTML As String
@@ -12,7 +12,7 @@ Partial Public Class Form1
     Private Const Ks_Hei_ID = "KS_Hei_504"
     Private Const KH_Otu_ID = "KH_Otu_505"
     Private Const KH_Hei_ID = "KH_Hei_505"
-    Dim l_cm() As Long
+    Dim l_cm(0) As Long
     Dim sH As Integer
 
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
@@ -93,7 +93,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub TextBox2_TextChanged_1(sender As Object, e As System.EventArgs)
+    Private Sub TextBox2_TextChanged_1(sender As Object, e As System.EventArgs) Handles TextBox2.TextChanged
         Dim a_Bo As Long
         Dim T_V() As String
         Dim a_text As String
@@ -414,14 +414,14 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub TextBox1_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub TextBox1_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyDown
         Dim i_k As Long
         i_k = e.KeyCode
         ' sH is 1 while Shift is down and is cleared again on its KeyUp.
         If i_k = 16 Then sH = 1
     End Sub
 
-    Private Sub TextBox1_KeyUp1(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub TextBox1_KeyUp1(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyUp
         Dim i_k As Long
         Dim a_iH As Long
 
@@ -479,7 +479,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub TextBox1_TextChanged_1(sender As Object, e As System.EventArgs)
+    Private Sub TextBox1_TextChanged_1(sender As Object, e As System.EventArgs) Handles TextBox1.TextChanged
         Dim a_st As String
         Dim a_ch As String
         Dim a_n As Long
@@ -515,11 +515,11 @@ Partial Public Class Form1
         TextBox1.Text = a_st
     End Sub
 
-    Private Sub Button2_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Button2_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Button2.MouseUp
         TextBox2.Text = "$z "
     End Sub
 
-    Private Sub ListBox1_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ListBox1_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles ListBox1.KeyUp
         Dim a_ch As String
         Dim a_sel As Long
         Dim a_Up As Long
@@ -553,7 +553,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ListBox1_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ListBox1_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles ListBox1.MouseUp
         Dim a_ch As String
         Dim a_sel As Long
         Dim a_Up As Long
@@ -582,7 +582,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ListBox2_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ListBox2_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles ListBox2.KeyUp
         Dim a_ch As String
         Dim a_sel As Long
         Dim a_sel1 As Long
@@ -617,7 +617,7 @@ Partial Public Class Form1
         Next
     End Sub
 
-    Private Sub ListBox2_MouseUp1(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ListBox2_MouseUp1(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles ListBox2.MouseUp
         Dim a_ch As String
         Dim a_sel As Long
         Dim a_sel1 As Long

@@ -6,14 +6,14 @@ Partial Public Class Form1
     ''' <summary>
     ''' Scroll offsets for WebBrowser3, ending in a -1 sentinel and read by Timer2_Tick.
     ''' </summary>
-    Dim q_cm() As Long
+    Dim q_cm(0) As Long
 
     Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
     Friend WithEvents WebBrowser3 As System.Windows.Forms.WebBrowser
     Friend WithEvents Timer2 As System.Windows.Forms.Timer
     Friend WithEvents CheckBox5 As System.Windows.Forms.CheckBox
 
-    Private Sub CheckBox2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox2.CheckedChanged
         Dim xk As Long
         Dim xi As Long = 0
         Dim SM As String
@@ -67,7 +67,7 @@ Partial Public Class Form1
         Loop
     End Sub
 
-    Private Sub Button3_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Button3_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Button3.MouseUp
         Dim SM As String = ""
         Dim moji_a As String
         Dim strFilePath As String
@@ -124,7 +124,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer2.Tick
         Dim xj As Long
         Dim tp As Long
 
@@ -146,7 +146,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub WebBrowser2_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs)
+    Private Sub WebBrowser2_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles WebBrowser2.DocumentCompleted
         Dim SM As String
         Dim CM() As String
         Dim xi As Long
@@ -227,7 +227,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub WebBrowser3_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs)
+    Private Sub WebBrowser3_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles WebBrowser3.DocumentCompleted
         Dim SM As String
         Dim CM() As String
         Dim xi As Long
@@ -286,7 +286,7 @@ Partial Public Class Form1
     Private Sub CheckBox5_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub ListBox4_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ListBox4_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListBox4.KeyUp
         Dim xi As Long
         Dim SM As String
         Dim CDic As Long
@@ -329,7 +329,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub ListBox4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ListBox4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListBox4.MouseUp
         Dim xi As Long
         Dim SM As String
         Dim CDic As Long
@@ -375,7 +375,7 @@ Partial Public Class Form1
     Private Sub ListBox3_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox3.SelectedIndexChanged
     End Sub
 
-    Private Sub CheckBox5_CheckedChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox5_CheckedChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox5.CheckedChanged
         Dim xk As Long
         Dim xi As Long = 0
         Dim SM As String
@@ -422,7 +422,7 @@ Partial Public Class Form1
         Loop
     End Sub
 
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Dim SMA As String
         Dim SM As String
         Dim SMB As String
