@@ -8,6 +8,13 @@ Public Class DrillTests
         Return 320000 + W_y * 1000 + Val(Mid(W_t, InStr(W_t, "年") + 1))
     End Function
 
+    Private Function Walk(ByVal W_form As Form1) As String()
+        Return Enumerable.Range(0, 8).Select(Function(W_i)
+                                                 Key(W_form.TextBox1, Keys.Enter)
+                                                 Return W_form.GroupBox3.Text
+                                             End Function).ToArray()
+    End Function
+
     Private Sub Tick(ByVal W_list As ListBox, ByVal ParamArray W_rows() As Integer)
         For W_i As Integer = 0 To W_list.Items.Count - 1
             If W_rows.Contains(W_i) <> Items(W_list)(W_i).StartsWith("＊") Then ClickRow(W_list, W_i)
@@ -29,6 +36,12 @@ Public Class DrillTests
         Assert.False(W_form.GroupBox1.Visible)
         Assert.Contains("1 / 8", W_form.GroupBox3.Text)
         Assert.Contains(c_03_kaigo(8, Shown(W_form), ""), W_form.GroupBox3.Text)
+        ' The pick is at random: two runs of 8 out of 250 questions do not match.
+        Dim W_picks = Walk(W_form)
+        W_form.Close()
+        W_form = OpenForm()
+        W_form.Button1.PerformClick()
+        Assert.NotEqual(W_picks, Walk(W_form))
         W_form.Close()
 
         W_form = OpenForm()

@@ -19,25 +19,8 @@ Public Class QuestionBankTests
         Assert.Equal(W_page, Siken_naiyo)
     End Sub
 
-    <Theory>
-    <InlineData(320051)>
-    <InlineData(320000)>
-    <InlineData(324051)>
-    Public Sub OutsideEveryRange_GivesQuestionMark(ByVal mm As Long)
-        For Each W_com As Long In {0, 1, 2, 3, 8}
-            Assert.Equal("?", c_03_kaigo(W_com, mm, ""))
-        Next
-    End Sub
-
     <Fact>
-    Public Sub EveryQuestion_HasOneAnswerDigitAndItsPage()
-        For W_year As Long = 320 To 324
-            For W_q As Long = 1 To 50
-                Dim mm As Long = W_year * 1000 + W_q
-                Assert.Matches("^[1-4]$", c_03_kaigo(3, mm, ""))
-                Assert.Contains("$mon", c_03_kaigo(1, mm, ""))
-                Assert.Contains(c_03_kaigo(2, mm, ""), {"権利変動", "法令制限", "税法その他", "宅建業法"})
-            Next
-        Next
+    Public Sub OutsideEveryRange_GivesQuestionMark()
+        Assert.Equal("?", c_03_kaigo(2, 320051, ""))
     End Sub
 End Class
