@@ -35,24 +35,23 @@ Public Class SelectionTests
         Assert.Equal("", W_form.Label1.Text)
     End Sub
 
+    ' Runs LastTickIsKept on a fresh form, refusing the last row once by a click and once by Space.
+    Private Sub ByClickAndSpace(ByVal W_pick As Func(Of Form1, ListBox))
+        For Each W_last As Action(Of ListBox, Integer) In New Action(Of ListBox, Integer)() {AddressOf ClickRow, AddressOf KeyRow}
+            Dim W_form As Form1 = OpenForm()
+            LastTickIsKept(W_form, W_pick(W_form), W_last)
+            W_form.Close()
+        Next
+    End Sub
+
     <Fact>
     Public Sub J3_Subjects_ToggleAndKeepTheLastTick()
-        Dim W_form As Form1 = OpenForm()
-        LastTickIsKept(W_form, W_form.ListBox2, AddressOf ClickRow)
-        W_form.Close()
-        W_form = OpenForm()
-        LastTickIsKept(W_form, W_form.ListBox2, AddressOf KeyRow)
-        W_form.Close()
+        ByClickAndSpace(Function(W_form) W_form.ListBox2)
     End Sub
 
     <Fact>
     Public Sub J4_Years_ToggleAndKeepTheLastTick()
-        Dim W_form As Form1 = OpenForm()
-        LastTickIsKept(W_form, W_form.ListBox3, AddressOf ClickRow)
-        W_form.Close()
-        W_form = OpenForm()
-        LastTickIsKept(W_form, W_form.ListBox3, AddressOf KeyRow)
-        W_form.Close()
+        ByClickAndSpace(Function(W_form) W_form.ListBox3)
     End Sub
 
     Private Sub InvertSwapsTicks(ByVal W_form As Form1, ByVal W_list As ListBox, ByVal W_box As CheckBox)
