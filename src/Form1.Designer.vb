@@ -165,6 +165,7 @@ Partial Class Form1
         Me.CheckBox4.Location = New System.Drawing.Point(476, 26)
         Me.CheckBox4.Size = New System.Drawing.Size(140, 20)
         Me.CheckBox4.Text = "CM"
+        Me.CheckBox4.Checked = True
         '
         'CM_label_01
         '

@@ -15,4 +15,17 @@ Public Class StartTests
         Assert.Equal({"平成２４年度", "平成２３年度", "平成２２年度", "平成２１年度", "平成２０年度"}, Items(W_form.ListBox3).Select(Function(W_s) Mid(W_s, 2, 6)).ToArray())
         W_form.Close()
     End Sub
+
+    <Fact>
+    Public Sub J11_Start_TickedCmBoxStartsTheBanners()
+        Dim W_form As Form1 = OpenForm()
+        Assert.True(W_form.CheckBox4.Checked)
+        For Each W_browser In {W_form.WebBrowser2, W_form.WebBrowser3}
+            Assert.False(W_browser.Visible)
+            Assert.Equal(1, CInt(W_browser.Tag))
+        Next
+        Assert.Equal(5000, W_form.Timer1.Interval)
+        Assert.Equal(5000, W_form.Timer2.Interval)
+        W_form.Close()
+    End Sub
 End Class
