@@ -51,6 +51,7 @@ Partial Public Class Form1
         Sw_Btn_2 = Array.LastIndexOf(LBc_03, "On")
 
         Sw_Cha = ListBox3.SelectedIndex
+        If Sw_Cha < 0 Then Exit Sub
         ' Each list item owns slot index*3+2 in LBc_03. If the only "On" slot is this item,
         ' turning it off is refused, so at least one group stays selected.
         Sw_Cha = Sw_Cha * 3 + 2
@@ -92,6 +93,7 @@ Partial Public Class Form1
         Sw_Btn_2 = Array.LastIndexOf(LBc_03, "On")
 
         Sw_Cha = ListBox3.SelectedIndex
+        If Sw_Cha < 0 Then Exit Sub
         Sw_Cha = Sw_Cha * 3 + 2
         If Sw_Btn_1 = Sw_Btn_2 And Sw_Btn_1 = Sw_Cha Then
             Label1.Text = "ひとつは選択してください。" & ControlChars.CrLf : Exit Sub

@@ -137,6 +137,7 @@ Partial Public Class Form1
             a_Bo = UBound(Pick_Up)
             Ti_m = 0
             Ti_ms = 0
+            Ty = c_sec
 
             TextBox2.Text = "$go "
             Exit Sub
@@ -219,8 +220,8 @@ Partial Public Class Form1
             ' Str pads positive numbers with a leading space, so 7 of 10 prints as " 7/ 10".
             i_s = Str(a_Bo) & "/" & Str(UBound(Pick_Up) + 1)
 
-            ' Ty is reset on every $go, so this spans only from the last question shown until now,
-            ' taken as milliseconds. For example, 125000 gives " 2分 5秒".
+            ' Ty is set on $s, so this spans the whole session until now, taken as milliseconds.
+            ' For example, 125000 gives " 2分 5秒".
             a_Up = c_sec
 
 
@@ -392,7 +393,6 @@ Partial Public Class Form1
         If T_V(0) <> "$go" Then Exit Sub
 
         Time_R(0) = c_sec
-        Ty = c_sec
         a_za = UBound(Pick_Up)
 
         ' Answer keys are loaded on the first display only, and only the last entry is tested to
@@ -530,6 +530,7 @@ Partial Public Class Form1
 
         Label1.Text = ""
         a_sel = ListBox1.SelectedIndex
+        If a_sel < 0 Then Exit Sub
 
         For a_Up = 0 To ListBox1.Items.Count - 1 Step 1
 
@@ -560,6 +561,7 @@ Partial Public Class Form1
         Dim i_p As Long
         Label1.Text = ""
         a_sel = ListBox1.SelectedIndex
+        If a_sel < 0 Then Exit Sub
 
         For a_Up = 0 To ListBox1.Items.Count - 1 Step 1
 
@@ -595,6 +597,7 @@ Partial Public Class Form1
         For a_Up = 0 To 1
             If a_Up = 0 Then Label1.Text = ""
             a_sel = ListBox2.SelectedIndex
+            If a_sel < 0 Then Exit Sub
             ' Ch_0 holds three entries per item, and the On/Off state is at index 3*i+2.
             a_sel1 = a_sel * 3
             a_ch = ListBox2.Items(a_sel)
@@ -627,6 +630,7 @@ Partial Public Class Form1
 
         If a_Up = 0 Then Label1.Text = ""
         a_sel = ListBox2.SelectedIndex
+        If a_sel < 0 Then Exit Sub
         a_sel1 = a_sel * 3
         ' "$On" briefly hides this item from IndexOf, so the check asks whether any other item is
         ' "On". If none is, the item is left "On" and the change is refused.

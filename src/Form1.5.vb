@@ -80,7 +80,7 @@ Partial Public Class Form1
         SM = SM & "<html><head><title></title></head>"
         SM = SM & "<body marginheight=0 marginwidth=0 topmargin=0 leftmargin=0>"
         SM = SM & "<p><a href=" & moji_a & "http://sponsor.example/" & moji_a & " target=" & moji_a & "_blank" & moji_a & ">" & _
-        "<img src=" & moji_a & "c:\banner.gif" & moji_a & " width=" & moji_a & "140px" & moji_a & " height=" & moji_a & "70px" & moji_a & " art =" & moji_a & _
+        "<img src=" & moji_a & "c:\banner.gif" & moji_a & " width=" & moji_a & "140px" & moji_a & " height=" & moji_a & "70px" & moji_a & " alt =" & moji_a & _
         "株式会社サンプル" & moji_a & " align=" & moji_a & "bottom" & moji_a & "></a> </P>"
         SM = SM & "</body></html>" & vbCrLf
         WebBrowser2.DocumentText = SM
@@ -301,11 +301,12 @@ Partial Public Class Form1
         CDic = 0
         If CDic = 0 Then Label1.Text = ""
         xi = ListBox4.SelectedIndex
+        If xi < 0 Then Exit Sub
         SM = ListBox4.Items(xi)
         If Mid(SM, 1, 1) = "　" Then
             ' Bit xi of Tag follows the tick of row xi. Ticking is always allowed, but unticking
-            ' happens only while another row stays ticked, so at least one row remains ticked. A
-            ' row must be selected, because Items(-1) throws.
+            ' happens only while another row stays ticked, so at least one row remains ticked. With
+            ' no row selected nothing happens.
             ListBox4.Tag = ListBox4.Tag Xor (2 ^ xi)
             SM = "＊" & Mid(SM, 2)
             ListBox4.Items(xi) = SM
@@ -343,6 +344,7 @@ Partial Public Class Form1
         CDic = 0
         If CDic = 0 Then Label1.Text = ""
         xi = ListBox4.SelectedIndex
+        If xi < 0 Then Exit Sub
         SM = ListBox4.Items(xi)
         If Mid(SM, 1, 1) = "　" Then
             ' Same toggle rule as ListBox4_KeyUp, so the two handlers must be kept in step.

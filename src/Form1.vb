@@ -991,7 +991,7 @@ Partial Public Class Form1
             ListBox3.Items.Add(Ch_I & "平成２４年度　　　　           ;$H24$m")
             ReDim Preserve LBc_03(Cn_I01 + 3)
             Cn_I01 = Cn_I01 + 1
-            LBc_03(Cn_I01) = Ch_I & "平成２４年度      　           ;$y2012$m"
+            LBc_03(Cn_I01) = Ch_I & "平成２４年度　　　　           ;$H24$m"
             LBc_03(Cn_I01 + 1) = ""
             LBc_03(Cn_I01 + 2) = Ch_l
 

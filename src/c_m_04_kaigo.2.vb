@@ -636,6 +636,7 @@ Partial Module c_m_04_kaigo
                 If wk_i > 4 Then Exit Do
             Loop
             Kubun = Kubun & "</ol>" & vbNewLine
+            Kubun = Kubun & S_Kotae & vbNewLine
 
             Kubun = Kubun & "<BR>　" & vbNewLine
             Kubun = Kubun & "<! CUT_2 ->" & vbNewLine

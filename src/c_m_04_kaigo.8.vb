@@ -827,7 +827,7 @@ Partial Module c_m_04_kaigo
         ' question, and stops at the empty seidou(2).
         For p = 1 To 5
             If seidou(p) = "" Then Exit For
-            st1 = st1 & Chr(12288) & seidou(p) + vbCrLf
+            st1 = st1 & ChrW(12288) & seidou(p) + vbCrLf
 
             st1 = st1 & "<BR>" & vbCrLf
         Next
@@ -840,7 +840,7 @@ Partial Module c_m_04_kaigo
             For p = 0 To 5
                 ' soe(5) is always empty, so at most five list items are written.
                 If soe(p) = "" Then Exit For
-                st1 = st1 & "<li>" & Chr(12288) & soe(p) & vbCrLf
+                st1 = st1 & "<li>" & ChrW(12288) & soe(p) & vbCrLf
             Next
             st1 = st1 & "</ol>" & vbCrLf
         Else
@@ -852,7 +852,7 @@ Partial Module c_m_04_kaigo
                 ' has already exited at the empty soe(5).
                 stNo = Mid("12345", p + 1, 1)
 
-                st1 = st1 & stNo & "." & Chr(12288) & "<BR>" & vbCrLf
+                st1 = st1 & stNo & "." & ChrW(12288) & "<BR>" & vbCrLf
 
                 ' After the "@" replacement this becomes <BR clear="all">, so the next choice
                 ' starts below any floating content.
@@ -860,7 +860,7 @@ Partial Module c_m_04_kaigo
             Next
         End If
 
-        st1 = st1 & "<BR>" & Chr(12288) & vbCrLf
+        st1 = st1 & "<BR>" & ChrW(12288) & vbCrLf
 
         st1 = st1 & "</p></B></font></body></html>" & vbCrLf
 

@@ -83,6 +83,7 @@ Public Class DrillTests
         Dim W_form As Form1 = OpenForm()
         ClickRow(W_form.ListBox1, 0)
         W_form.Button1.PerformClick()
+        Threading.Thread.Sleep(1100)
         Dim W_first As Long = Shown(W_form)
         W_form.TextBox1.Text = c_03_kaigo(3, W_first, "")
         Key(W_form.TextBox1, Keys.Enter)
@@ -97,6 +98,8 @@ Public Class DrillTests
 
         Dim W_html As String = Finish(W_form, "OK")
         Assert.Contains("正解率　 1/ 4", W_html)
+        ' The time runs from Go, not from the last question shown.
+        Assert.Matches("解答時間 0分 [1-9]秒", W_html)
         Assert.Equal(1, CountOf(W_html, "<td>○</td>"))
         Assert.Equal(3, CountOf(W_html, "<td>×</td>"))
         Assert.Contains("解答＞＞" & c_03_kaigo(3, W_first, "") & "　　正解＞＞", W_html)

@@ -20,6 +20,14 @@ Public Class QuestionBankTests
     End Sub
 
     <Fact>
+    Public Sub EveryPage_ListsItsFourChoices()
+        For Each mm In Enumerable.Range(0, 5).SelectMany(Function(W_y) Enumerable.Range(320001 + W_y * 1000, 50))
+            Dim W_page As String = c_03_kaigo(1, mm, "")
+            Assert.True(4 = (W_page.Length - W_page.Replace("<li>", "").Length) \ 4, mm & " lists other than four choices")
+        Next
+    End Sub
+
+    <Fact>
     Public Sub OutsideEveryRange_GivesQuestionMark()
         Assert.Equal("?", c_03_kaigo(2, 320051, ""))
     End Sub

@@ -2,6 +2,9 @@ Public Class SelectionTests
     <Fact>
     Public Sub J2_QuestionCount_ClickAndSpaceMoveTheMark()
         Dim W_form As Form1 = OpenForm()
+        ' A click on the list's blank area, with no row selected, leaves the mark where it is.
+        ClickRow(W_form.ListBox1, -1)
+        Assert.StartsWith("＊", Items(W_form.ListBox1)(1))
         ClickRow(W_form.ListBox1, 2)
         Assert.Equal(14, CInt(W_form.ListBox1.Tag))
         Assert.Equal({False, False, True, False, False, False}, Items(W_form.ListBox1).Select(Function(W_s) W_s.StartsWith("＊")).ToArray())
@@ -16,6 +19,9 @@ Public Class SelectionTests
     ' Unticks every row but the last by clicks, then tries the last one by W_last.
     Private Sub LastTickIsKept(ByVal W_form As Form1, ByVal W_list As ListBox, ByVal W_last As Action(Of ListBox, Integer))
         Dim W_n As Integer = W_list.Items.Count
+        ' With no row selected nothing changes.
+        W_last(W_list, -1)
+        Assert.True(Items(W_list).All(Function(W_s) W_s.StartsWith("＊")))
         ClickRow(W_list, 0)
         Assert.StartsWith("　", Items(W_list)(0))
         ClickRow(W_list, 0)
