@@ -70,10 +70,6 @@ Partial Public Class Form1
     Private Sub Button3_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Button3.MouseUp
         Dim SM As String = ""
         Dim moji_a As String
-        Dim strFilePath As String
-        Dim SM_cmd As String
-        Dim moji_b As String
-        Dim moji_c As String
 
         ' moji_a is one double-quote character, used to quote each attribute value.
         moji_a = """"
@@ -87,27 +83,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim SM As String
-        Dim xj As Long
-        Dim xo As Long
-        Dim SMA() As String
-        Dim SMA2() As String
-        Dim xi As Long
-        Dim JY As Long
-        Dim xs As Long
-        Dim CD_jis As Long
-        Dim CM_wow As Long
-        Dim CD As Long
-        Dim CM_type As String
-        Dim CM As String
-        Dim SMS As Long
-        Dim SMS2 As Long
-        Dim SM_cmd As String
-        Dim fn As Long
-        Dim moji_a As String
-        Dim moji_b As String
-        Dim CM_h1() As Long
-        Dim moji_c As String
 
     End Sub
 
@@ -151,12 +126,8 @@ Partial Public Class Form1
         Dim CM() As String
         Dim xi As Long
         Dim xj As Long
-        Dim xo As Long
-        Dim xs As Long
         Dim wowj As Integer
         Dim xp As Integer
-        Dim CMS(0) As String
-        Dim waru As Double
 
         xi = 0
         If WebBrowser2.Visible = False And WebBrowser2.Tag = 1 Then
@@ -219,7 +190,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub GroupBox3_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        Dim xj As Long = 0
 
     End Sub
 
@@ -232,13 +202,9 @@ Partial Public Class Form1
         Dim CM() As String
         Dim xi As Long
         Dim xj As Long
-        Dim xo As Long
-        Dim xs As Long
         Dim wowj As Integer
         Dim xp As Integer
 
-        Dim CMS(0) As String
-        Dim waru As Double
         xi = 0
         ' Same two-stage load as WebBrowser2, keyed by the "04233ID" marker, and it fills q_cm for
         ' Timer2_Tick.
@@ -426,7 +392,6 @@ Partial Public Class Form1
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Dim SMA As String
-        Dim SM As String
         Dim SMB As String
         Dim SMC As String
         Dim SMD As String
@@ -437,8 +402,6 @@ Partial Public Class Form1
         Dim SMN As String
         Dim SMO As String
         Dim fn As System.IO.StreamWriter
-        Dim xi As Long
-        Dim CM() As String
         Dim xo As Long
         Dim SMS As String
 
@@ -550,21 +513,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim SMA As String
-        Dim SM As String
-        Dim SMB As String
-        Dim SMC As String
-        Dim SMD As String
-        Dim SME As String
-        Dim xj As Long
-        Dim xk As Long
-        Dim SMM As String
-        Dim SMN As String
-        Dim SMO As String
-        Dim fn As System.IO.StreamWriter
-        Dim xi As Long
-        Dim CM() As String
-        Dim xo As Long
 
     End Sub
 End Class

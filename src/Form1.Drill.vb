@@ -98,7 +98,6 @@ Partial Public Class Form1
         Dim T_V() As String
         Dim a_text As String
         Dim a_za As Long
-        Dim a_Rn As Long
         Dim a_out As String
         Dim a_Up As Long
         Dim i_s As String

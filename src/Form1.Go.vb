@@ -121,14 +121,14 @@ Partial Public Class Form1
 
 #Region "問題一覧"
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click 'Go button
-        Dim Sw_t, Sw_1, Sw_k, Sw_Cha, Sw_Btn_1_Go, Sw_Btn_4_PDF, Sw_1p, Sw_2p As Long
-        Dim Wk_Area(12), Wk_out, W_str, W_Mid, W_Top As String
+        Dim Sw_t, Sw_1, Sw_k, Sw_Cha, Sw_Btn_1_Go, Sw_Btn_4_PDF As Long
+        Dim W_Mid, W_Top As String
         ReDim Pick_Naiyo(0) '念のため
 
         Sw_Btn_4_PDF = ListBox3.Items.Count + 1
         Dim LBc_Seikei(Sw_Btn_4_PDF) As String '出題する問題
-        Sw_t = 0 : Dim Sw_Min_3, Sw_Max_3, W_sti As Long :
-        Dim W_Button1, W_PlusTop As String
+        Sw_t = 0 : Dim Sw_Min_3, W_sti As Long :
+        Dim W_Button1 As String
 
         Dim Sw3, W_Btn_2 As Long
         For Sw_k = 0 To ListBox3.Items.Count - 1 Step 1
@@ -146,7 +146,7 @@ Partial Public Class Form1
         Sw_Min_3 = UBound(Ch_0)
         W_sti = CLng(ListBox3.Tag) '指定 $a ～ $z
 
-        Dim W_Arraystr, W_arry3(), LBc_ListData() As String
+        Dim W_Arraystr, W_arry3() As String
 
         W_Arraystr = "" : W_Top = ""
 
@@ -253,9 +253,9 @@ Partial Public Class Form1
         ' only a button captioned exactly "Go" goes on to the results file. Any other sender stops
         ' here with the Pick arrays already filled.
         If W_Mid <> "System.Windows.Forms.Button, Text: Go" Then Exit Sub 'PDFの時脱出
-        Dim W_log, W_dat_1, W_dat_2, W_Sikenn_1 As String
+        Dim W_log, W_dat_2, W_Sikenn_1 As String
 
-        Sw_Btn_4_PDF = 0 : Dim sw_c As Long : Dim fs As System.IO.FileStream, sr As System.IO.StreamReader
+        Sw_Btn_4_PDF = 0 : Dim fs As System.IO.FileStream, sr As System.IO.StreamReader
         W_log = System.IO.Directory.GetCurrentDirectory() & "\Kaigo_00_Test_Keltuka.html"
         If Dir(W_log) = "" Then : fs = System.IO.File.Create(W_log) : fs.Close() : End If
         ' 4194304 bytes is 4 MiB. The whole file is read into memory as UTF-8.

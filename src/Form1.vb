@@ -8,8 +8,6 @@ Partial Public Class Form1
     ''' groups consecutive questions by the subject name that c_03_kaigo returns.
     ''' </summary>
     Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
-        Dim Ch_Array(18) As String
-        Dim ChkBox As CheckBox = TryCast(sender, CheckBox)
 
         ' Cn_I01 has two jobs. Inside the loops it holds the question number. Right after each
         ' loop it is reset and used as the write index into LBc_03.
@@ -24,8 +22,6 @@ Partial Public Class Form1
         Dim Ch_kubun As String
 
         Dim Al_I As Long
-        Dim Array01(0) As Long
-        Dim Array02(1) As Long
 
         ' Each of these blocks overwrites the one before it. Only the last block's values reach
         ' the branch tests below.

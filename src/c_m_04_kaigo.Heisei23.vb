@@ -14,9 +14,9 @@ Module c_m_04_kaigo
     '-----------------------------------------------------------------------------------------------------
     Public Function c_23_Taku(ByVal com As Long, ByVal mm As Long, _
                               ByVal St As String) As String
-        Dim Fol, Fol_Nai As String
+        Dim Fol_Nai As String
         Dim i As Long
-        Dim Dr(5), Fol_Kaito As String
+        Dim Dr(5) As String
         Dim Fol_Mei(), Fol_ABC(5) As String
         ReDim Fol_Mei(5)
 
@@ -450,7 +450,7 @@ Module c_m_04_kaigo
             Siken_Kubun = c_23_Taku
             Exit Function
         End If
-        Dim Kes, Kotae As String
+        Dim Kotae As String
 
         ' Choice k adds the digit k+1 when its string contains "On". Several tagged choices give
         ' several digits in order; for example, tags on Dr(1) and Dr(3) give "24". No tag gives
