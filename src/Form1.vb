@@ -478,7 +478,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 111001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -510,7 +509,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 110001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -542,7 +540,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 109001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -580,7 +577,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 108001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -615,7 +611,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 107001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -647,7 +642,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 106001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -679,7 +673,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 105001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -712,7 +705,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 104001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -744,7 +736,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 103001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -995,7 +986,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 323001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -1030,7 +1020,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 322001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -1062,7 +1051,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 321001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
@@ -1097,7 +1085,6 @@ Partial Public Class Form1
             i = 0 : Cn_I01 = 320001
             Do
                 Ch_yy = c_03_kaigo(2, Cn_I01, "")
-                If Ch_yy = "?" Then Ch_yy = Ch_yy
                 If Ch_yy <> Ch_kubun Then
                     Ch_f = "$l" + Ch_yy
                     Al_I = Array.IndexOf(Ch_0, Ch_f)
