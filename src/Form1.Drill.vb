@@ -24,7 +24,7 @@ Partial Public Class Form1
         Dim i_k As Long
 
         i_k = e.KeyCode
-        If i_k = 13 Or i_k = 40 Then
+        If i_k = Keys.Enter Or i_k = Keys.Down Then
             ' The answer is saved before the command is written to TextBox2, whose handler may
             ' change Pick_Up_No.
             Pick_St(Pick_Up_No) = TextBox1.Text
@@ -33,7 +33,7 @@ Partial Public Class Form1
             ' the new question's stored answer.
             TextBox1.Text = Pick_St(Pick_Up_No)
         Else
-            If i_k = 38 Or i_k = 13 Then
+            If i_k = Keys.Up Or i_k = Keys.Enter Then
                 Pick_St(Pick_Up_No) = TextBox1.Text
                 TextBox2.Text = "$m "
                 TextBox1.Text = Pick_St(Pick_Up_No)
@@ -146,10 +146,8 @@ Partial Public Class Form1
 
 
             a_Bo = UBound(Pick_Up)
-            ' MessageBox.Show returns DialogResult.OK, whose value is 1, so "1" means the user
-            ' confirmed.
             a_text = MessageBox.Show("試験を終わりますか？", "試験完了", MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
-            If a_text <> "1" Then
+            If a_text <> vbOK Then
 
                 TextBox2.Text = ""
 
@@ -417,7 +415,7 @@ Partial Public Class Form1
         Dim i_k As Long
         i_k = e.KeyCode
         ' sH is 1 while Shift is down and is cleared again on its KeyUp.
-        If i_k = 16 Then sH = 1
+        If i_k = Keys.ShiftKey Then sH = 1
     End Sub
 
     Private Sub TextBox1_KeyUp1(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyUp
@@ -426,21 +424,21 @@ Partial Public Class Form1
 
 
         i_k = e.KeyCode
-        If i_k = 16 Then sH = 0
+        If i_k = Keys.ShiftKey Then sH = 0
 
         ' And binds tighter than Or here, so Enter saves and advances even while Shift is held,
         ' but Down advances only without Shift.
-        If i_k = 13 Or i_k = 40 And sH = 0 Then
+        If i_k = Keys.Enter Or i_k = Keys.Down And sH = 0 Then
             Pick_St(Pick_Up_No) = TextBox1.Text
             TextBox2.Text = "$a "
             TextBox1.Text = Pick_St(Pick_Up_No)
         Else
-            If i_k = 38 And sH = 0 Then
+            If i_k = Keys.Up And sH = 0 Then
                 Pick_St(Pick_Up_No) = TextBox1.Text
                 TextBox2.Text = "$m "
                 TextBox1.Text = Pick_St(Pick_Up_No)
             Else
-                If i_k = 38 And sH = 1 Then
+                If i_k = Keys.Up And sH = 1 Then
                     ' Scrolls only when the content is taller than the control. Each step is a
                     ' quarter of the control's height, so a 400-pixel view moves 100 pixels.
                     a_iH = WebBrowser1.Document.Body.ScrollRectangle.Height() - WebBrowser1.Size.Height()
@@ -457,7 +455,7 @@ Partial Public Class Form1
                     If i_k < 0 Then i_k = 0
                     WebBrowser1.Document.Body.ScrollTop = i_k
                 Else
-                    If i_k = 40 And sH = 1 Then
+                    If i_k = Keys.Down And sH = 1 Then
                         a_iH = WebBrowser1.Document.Body.ScrollRectangle.Height() - WebBrowser1.Size.Height()
 
                         If a_iH < 0 Then

@@ -381,9 +381,8 @@ Partial Public Class Form1
             i = UBound(Pick_Up)
             TextBox2S = MessageBox.Show("試験を終わりますか？", "試験完了", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
 
-            ' MessageBox.Show returns a DialogResult, and DialogResult.Yes is 6 as a string. No
-            ' and Cancel both fall to the Else branch.
-            If TextBox2S = "6" Then
+            ' No and Cancel both fall to the Else branch.
+            If TextBox2S = vbYes Then
                 i = 0
                 KaigoHTML = Directory.GetCurrentDirectory() & "\Kaigo_00_Test_Keltuka.html"
 
