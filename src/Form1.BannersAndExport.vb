@@ -69,15 +69,14 @@ Partial Public Class Form1
 
     Private Sub Button3_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Button3.MouseUp
         Dim SM As String = ""
-        Dim moji_a As String
+        Dim Quote As String
 
-        ' moji_a is one double-quote character, used to quote each attribute value.
-        moji_a = """"
+        Quote = """"
         SM = SM & "<html><head><title></title></head>"
         SM = SM & "<body marginheight=0 marginwidth=0 topmargin=0 leftmargin=0>"
-        SM = SM & "<p><a href=" & moji_a & "http://sponsor.example/" & moji_a & " target=" & moji_a & "_blank" & moji_a & ">" & _
-        "<img src=" & moji_a & "c:\banner.gif" & moji_a & " width=" & moji_a & "140px" & moji_a & " height=" & moji_a & "70px" & moji_a & " alt =" & moji_a & _
-        "株式会社サンプル" & moji_a & " align=" & moji_a & "bottom" & moji_a & "></a> </P>"
+        SM = SM & "<p><a href=" & Quote & "http://sponsor.example/" & Quote & " target=" & Quote & "_blank" & Quote & ">" & _
+        "<img src=" & Quote & "c:\banner.gif" & Quote & " width=" & Quote & "140px" & Quote & " height=" & Quote & "70px" & Quote & " alt =" & Quote & _
+        "株式会社サンプル" & Quote & " align=" & Quote & "bottom" & Quote & "></a> </P>"
         SM = SM & "</body></html>" & vbCrLf
         WebBrowser2.DocumentText = SM
     End Sub

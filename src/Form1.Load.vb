@@ -10,8 +10,8 @@ Partial Public Class Form1
         Dim i As Long
         Dim j As Long
         Dim l As Long
-        Dim s_Max As String
-        Dim s_Min As String
+        Dim Quote As String
+        Dim Work_Dir As String
         Dim a_Rnd() As String
         ReDim a_Rnd(0)
 
@@ -249,10 +249,9 @@ Partial Public Class Form1
         c_Time(1) = -1
         c_Time(2) = -1
 
-        ' s_Max is one double-quote character used to quote HTML attributes. s_Min makes img src
-        ' an absolute local path to a gif beside the program.
-        s_Max = """"
-        s_Min = Directory.GetCurrentDirectory()
+        ' Work_Dir makes img src an absolute local path to a gif in the working folder.
+        Quote = """"
+        Work_Dir = Directory.GetCurrentDirectory()
 
         j = 0
         i = 0
@@ -276,7 +275,7 @@ Partial Public Class Form1
 
             KaigoHTML = KaigoHTML & "<html><head><title></title></head>"
             KaigoHTML = KaigoHTML & "<body marginheight=0 marginwidth=0 topmargin=0 leftmargin=0>"
-            KaigoHTML = KaigoHTML & "<p><a href=" & s_Max & "http://drill.cm-site.example/main_0K.html" & s_Max & " target=" & s_Max & "_blank" & s_Max & "><img src=" & s_Max & s_Min & "\20100406_CM_06.gif" & s_Max & " width=" & s_Max & "140px" & s_Max & " height=" & s_Max & "70px" & s_Max & " art =" & s_Max & "サンプル工房 丙式 V0501" & s_Max & " align=" & s_Max & "bottom" & s_Max & "></a> </P>"
+            KaigoHTML = KaigoHTML & "<p><a href=" & Quote & "http://drill.cm-site.example/main_0K.html" & Quote & " target=" & Quote & "_blank" & Quote & "><img src=" & Quote & Work_Dir & "\20100406_CM_06.gif" & Quote & " width=" & Quote & "140px" & Quote & " height=" & Quote & "70px" & Quote & " art =" & Quote & "サンプル工房 丙式 V0501" & Quote & " align=" & Quote & "bottom" & Quote & "></a> </P>"
 
             ' Str(j) adds a leading space for non-negative values, e.g. Str(0) = " 0", so each
             ' page carries its own index.
@@ -294,7 +293,7 @@ Partial Public Class Form1
 
             KaigoHTML = KaigoHTML & "<html><head><title></title></head>"
             KaigoHTML = KaigoHTML & "<body marginheight=0 marginwidth=0 topmargin=0 leftmargin=0>"
-            KaigoHTML = KaigoHTML & "<p><a href=" & s_Max & "http://drill.cm-site.example/main_0S.html" & s_Max & " target=" & s_Max & "_blank" & s_Max & "><img src=" & s_Max & s_Min & "\Otu_S03.gif" & s_Max & " width=" & s_Max & "140px" & s_Max & " height=" & s_Max & "70px" & s_Max & " art =" & s_Max & "サンプル工房 丙式 V0501" & s_Max & " align=" & s_Max & "bottom" & s_Max & "></a> </P>"
+            KaigoHTML = KaigoHTML & "<p><a href=" & Quote & "http://drill.cm-site.example/main_0S.html" & Quote & " target=" & Quote & "_blank" & Quote & "><img src=" & Quote & Work_Dir & "\Otu_S03.gif" & Quote & " width=" & Quote & "140px" & Quote & " height=" & Quote & "70px" & Quote & " art =" & Quote & "サンプル工房 丙式 V0501" & Quote & " align=" & Quote & "bottom" & Quote & "></a> </P>"
 
             KaigoHTML = KaigoHTML & "</body></html>" & vbCrLf & "<!-- " & Str(j) & " -->"
 
