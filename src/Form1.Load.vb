@@ -275,7 +275,7 @@ Partial Public Class Form1
 
             KaigoHTML = KaigoHTML & "<html><head><title></title></head>"
             KaigoHTML = KaigoHTML & "<body marginheight=0 marginwidth=0 topmargin=0 leftmargin=0>"
-            KaigoHTML = KaigoHTML & "<p><a href=" & Quote & "http://drill.cm-site.example/main_0K.html" & Quote & " target=" & Quote & "_blank" & Quote & "><img src=" & Quote & Work_Dir & "\20100406_CM_06.gif" & Quote & " width=" & Quote & "140px" & Quote & " height=" & Quote & "70px" & Quote & " art =" & Quote & "サンプル工房 丙式 V0501" & Quote & " align=" & Quote & "bottom" & Quote & "></a> </P>"
+            KaigoHTML = KaigoHTML & "<p><a href=" & Quote & "http://drill.cm-site.example/main_0K.html" & Quote & " target=" & Quote & "_blank" & Quote & "><img src=" & Quote & Work_Dir & "\20100406_CM_06.gif" & Quote & " width=" & Quote & "140px" & Quote & " height=" & Quote & "70px" & Quote & " alt =" & Quote & "サンプル工房 丙式 V0501" & Quote & " align=" & Quote & "bottom" & Quote & "></a> </P>"
 
             ' Str(j) adds a leading space for non-negative values, e.g. Str(0) = " 0", so each
             ' page carries its own index.
@@ -293,7 +293,7 @@ Partial Public Class Form1
 
             KaigoHTML = KaigoHTML & "<html><head><title></title></head>"
             KaigoHTML = KaigoHTML & "<body marginheight=0 marginwidth=0 topmargin=0 leftmargin=0>"
-            KaigoHTML = KaigoHTML & "<p><a href=" & Quote & "http://drill.cm-site.example/main_0S.html" & Quote & " target=" & Quote & "_blank" & Quote & "><img src=" & Quote & Work_Dir & "\Otu_S03.gif" & Quote & " width=" & Quote & "140px" & Quote & " height=" & Quote & "70px" & Quote & " art =" & Quote & "サンプル工房 丙式 V0501" & Quote & " align=" & Quote & "bottom" & Quote & "></a> </P>"
+            KaigoHTML = KaigoHTML & "<p><a href=" & Quote & "http://drill.cm-site.example/main_0S.html" & Quote & " target=" & Quote & "_blank" & Quote & "><img src=" & Quote & Work_Dir & "\Otu_S03.gif" & Quote & " width=" & Quote & "140px" & Quote & " height=" & Quote & "70px" & Quote & " alt =" & Quote & "サンプル工房 丙式 V0501" & Quote & " align=" & Quote & "bottom" & Quote & "></a> </P>"
 
             KaigoHTML = KaigoHTML & "</body></html>" & vbCrLf & "<!-- " & Str(j) & " -->"
 
