@@ -114,7 +114,7 @@ Partial Public Class Form1
             If xj < 0 Then xj = -1
             xj = xj + 1
             If q_cm(xj) < 0 Then xj = 0
-            WebBrowser3.Document.Body.ScrollTop = CInt(q_cm(xj))
+            WebBrowser3.Document.Body.ScrollTop = q_cm(xj)
             ' After the first switch, the 6-second interval set on load becomes 3 minutes.
             Timer2.Interval = 180000
         End If
@@ -137,7 +137,7 @@ Partial Public Class Form1
             ' second address. The count token must parse to at least 1.
             xi = Array.IndexOf(CM, "0423ID")
             If xi < 0 Then Exit Sub
-            wowj = CInt(Val(CM(xi + 1)))
+            wowj = Val(CM(xi + 1))
             xj = c_sec() Mod wowj
             ' Tag moves from 1 to 2 before navigating. The next DocumentCompleted then reads the
             ' chosen page as an offset list instead of choosing again.
@@ -179,10 +179,10 @@ Partial Public Class Form1
         ReDim Preserve l_cm(xp)
         c_Rnd_St(CM)
         For xj = 0 To UBound(CM)
-            l_cm(xj) = CDbl(Val(CM(xj)))
+            l_cm(xj) = Val(CM(xj))
         Next xj
         l_cm(xj) = -1
-        WebBrowser2.Document.Body.ScrollTop = CInt(l_cm(0))
+        WebBrowser2.Document.Body.ScrollTop = l_cm(0)
         SM = WebBrowser2.DocumentText
         WebBrowser2.Visible = True
         Timer1.Interval = 5000
@@ -212,7 +212,7 @@ Partial Public Class Form1
             CM = Split(SM, "#", -1)
             xi = Array.IndexOf(CM, "04233ID")
             If xi < 0 Then Exit Sub
-            wowj = CInt(Val(CM(xi + 1)))
+            wowj = Val(CM(xi + 1))
             xj = c_sec() Mod wowj
             WebBrowser3.Tag = 2
             xi = xi + 2
@@ -240,10 +240,10 @@ Partial Public Class Form1
         ReDim Preserve q_cm(xp)
         c_Rnd_St(CM)
         For xj = 0 To UBound(CM)
-            q_cm(xj) = CDbl(Val(CM(xj)))
+            q_cm(xj) = Val(CM(xj))
         Next xj
         q_cm(xj) = -1
-        WebBrowser3.Document.Body.ScrollTop = CInt(q_cm(0))
+        WebBrowser3.Document.Body.ScrollTop = q_cm(0)
         WebBrowser3.Visible = True
         Timer2.Interval = 6000
     End Sub
