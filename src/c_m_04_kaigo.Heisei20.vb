@@ -9,7 +9,7 @@ Partial Module c_m_04_kaigo
     Public Function c_20_Taku(ByVal com As Long, ByVal mm As Long, ByVal St As String) As String
         ' Pa, Pd and Pf each hold indexes 0 to 5. The loops below read up to index 5, so none of
         ' them may have fewer than six slots.
-        Dim bfnm As String, i As Long, Pd(5) As String, Pa() As String, Pf(5) As String, Cho As String
+        Dim bfnm As String, i As Long, Pd(5) As String, Pa() As String, Pf(5) As String, Work_Dir As String
         ReDim Pa(5)
         ' The output loops treat the first empty string as the end of a list. So every slot starts
         ' as "", and a branch fills only the slots it needs.
@@ -20,7 +20,7 @@ Partial Module c_m_04_kaigo
         Next
         ' The working directory is captured here. Its only use is to replace the "$oi" token near
         ' the end.
-        Cho = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
         Dim Sts As String = "?"
         ' The ranges do not overlap, so the order of these tests does not matter. Tax and other
         ' topics come in two blocks, 26 to 29 and 46 to 50. Example: 320047 gives 税法その他, and
@@ -38,7 +38,7 @@ Partial Module c_m_04_kaigo
         If Sts = "?" Then Return bfnm
         ' com = 2 stops with the subject name only, and no question text is built.
         If com = 2 Then Return bfnm
-        Cho = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
         bfnm = "?"
         ' Each branch fills Pa(0) with a header marker, Pa(1) onward with the question stem, Pd(0)
         ' to Pd(3) with the four choices, and Pf with lettered sub-items when the question has
@@ -501,7 +501,7 @@ Partial Module c_m_04_kaigo
             Sts = Sts + "<BR>　" + vbCrLf
             Sts = Sts + "</p></B></font></body></html>" + vbCrLf
             ' Every "$oi" anywhere in the page is replaced by the directory captured at the start.
-            Sts = Replace(Sts, "$oi", Cho)
+            Sts = Replace(Sts, "$oi", Work_Dir)
             ' Every "@" in the page becomes a double quote. That includes any "@" in the question
             ' text or in the directory path inserted just before.
             Sts = Replace(Sts, "@", Chr(34))

@@ -20,10 +20,9 @@ Partial Module c_m_04_kaigo
         Next i
 
         'ｶﾚﾝﾄﾞｰ
-        Dim kaigo As String
-        ' kaigo holds the working directory. Its only use is to replace "$oi" tokens in the
-        ' finished page.
-        kaigo = System.IO.Directory.GetCurrentDirectory()
+        Dim Work_Dir As String
+        ' Its only use is to replace "$oi" tokens in the finished page.
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
 
         ' The subject comes from these numeric ranges alone, not from the $Bun tag written into
         ' each question's header. Editing a $Bun tag therefore changes nothing returned here. For
@@ -45,7 +44,7 @@ Partial Module c_m_04_kaigo
 
         ' com 2 ends here, so its return value is the subject string set just above.
         If com = 2 Then GoTo goto_Kaitou_2
-        kaigo = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
         c_21_Taku = "?"
         ' Each label tests one number and jumps to the next label on a mismatch. The matching
         ' block fills the arrays and jumps to goto_line_500. The last three digits of mm equal the
@@ -675,7 +674,7 @@ goto_line_500:
 
         ' Every "$oi" in the page becomes the directory read at the start of the call. This runs
         ' before the "@" replace, so an "@" in that path would also turn into a double quote.
-        c_21_Taku = Replace(c_21_Taku, "$oi", kaigo, 1, -1)
+        c_21_Taku = Replace(c_21_Taku, "$oi", Work_Dir, 1, -1)
         c_21_Taku = Replace(c_21_Taku, "@", Chr(34), 1, -1)
 
         ' Only this path stores the page in Siken_naiyo. com 2 and com 3 leave it unchanged.

@@ -7,7 +7,7 @@ Partial Module c_m_04_kaigo
     Function c_22_Taku(ByVal com As Long, ByVal mm As Long, ByVal St As String) As String
         '   year  2010年　宅建  com = 1: 問題　com = 2: 解答　com3 = 3: for Main Programe - Testing- Katken.vbp
         Dim i As Long
-        Dim dir As String
+        Dim Work_Dir As String
         ' Siken_Bun holds the answer choices, Siken_Bun1 the header and question lines, and Aizu1
         ' the labelled statements. All three are indexed 0 to 5.
         Dim Siken_Bun(5) As String
@@ -30,7 +30,7 @@ Partial Module c_m_04_kaigo
 
         ' This is the process's current directory at call time. It is used only to replace "$oi"
         ' in the finished page.
-        dir = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
         Siken_Bun2 = "?"
         ' mm minus 322000 is the question number. Numbers 1 to 14 give 権利変動, 15 to 22 give 法令制限,
         ' 23 to 25 and 46 to 50 give 税法その他, and 26 to 45 give 宅建業法. The ranges do not overlap, so
@@ -54,7 +54,7 @@ Partial Module c_m_04_kaigo
         ' for mm = 322033. No answer string or page is built, and Siken_Kotae and Siken_naiyo are
         ' not assigned.
         If (com = 2) Then Exit Function
-        dir = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
         c_22_Taku = "?"
         ' Each test passes any other mm on to the next label, and the chain runs in mm order from
         ' 322001 to 322050 even though the label names do not follow that order. Every block ends
@@ -619,9 +619,9 @@ Skip_20x:
         End If
         Siken_Bun2 = Siken_Bun2 + "<BR>" + ChrW(&H3000) + vbCrLf
         Siken_Bun2 = Siken_Bun2 + "</p></B></font></body></html>" + vbCrLf
-        ' Every "$oi" becomes the working directory held in dir. This runs before the "@"
+        ' Every "$oi" becomes the working directory. This runs before the "@"
         ' replacement, so an "@" inside the directory path would also end up as a double quote.
-        Siken_Bun2 = Replace(Siken_Bun2, "$oi", dir)
+        Siken_Bun2 = Replace(Siken_Bun2, "$oi", Work_Dir)
         Siken_Bun2 = Replace(Siken_Bun2, "@", ChrW(&H22))
         ' The finished page is both returned and stored in Siken_naiyo.
         c_22_Taku = Siken_Bun2

@@ -14,7 +14,7 @@ Module c_m_04_kaigo
     '-----------------------------------------------------------------------------------------------------
     Public Function c_23_Taku(ByVal com As Long, ByVal mm As Long, _
                               ByVal St As String) As String
-        Dim Fol_Nai As String
+        Dim Work_Dir As String
         Dim i As Long
         Dim Dr(5) As String
         Dim Fol_Mei(), Fol_ABC(5) As String
@@ -32,7 +32,7 @@ Module c_m_04_kaigo
         ' GetCurrentDirectory returns the process working directory, not the program's folder. The
         ' page builder substitutes this path for every "$oi" marker, so the page depends on where
         ' the program was started from.
-        Fol_Nai = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
         Dim Sp As String
         Sp = "?"
         ' The ranges do not overlap, so the order of these tests does not matter. Codes 323046 to
@@ -52,7 +52,7 @@ Module c_m_04_kaigo
         If Sp = "?" Then Exit Function
         ' Mode 2 needs only the subject, so it leaves before any question text is loaded.
         If com = 2 Then Exit Function
-        Fol_Nai = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
         c_23_Taku = "?"
         ' Each branch fills exactly one question. Fol_Mei(0) is a header line, and Fol_Mei(1)
         ' onward are the question paragraphs. Fol_ABC holds labelled statements for combination
@@ -549,7 +549,7 @@ Module c_m_04_kaigo
         Sp += "</p></B></font></body></html>" + vbCrLf
         ' "$oi" becomes the working directory read at the top of the function. This runs before
         ' the "@" replacement, so an "@" in the directory path would also turn into a quote.
-        Sp = Replace(Sp, "$oi", Fol_Nai)
+        Sp = Replace(Sp, "$oi", Work_Dir)
 
         Sp = Replace(Sp, "@", Chr(34))
 

@@ -16,7 +16,7 @@ Partial Module c_m_04_kaigo
         Dim cm(5) As String
         Dim Siken_naiyouT As String
 
-        Dim cd As String
+        Dim Work_Dir As String
         Dim ss As String
         Dim Kaito_r As String
         ' Every slot starts as an empty string. An empty slot marks the end of the filled ones,
@@ -26,8 +26,8 @@ Partial Module c_m_04_kaigo
             ci(i) = ""
             cm(i) = ""
         Next i
-        ' cd is used only to replace "$oi" in the page text.
-        cd = System.IO.Directory.GetCurrentDirectory()
+        ' Work_Dir is used only to replace "$oi" in the page text.
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
         ss = "?"
         '24年試験
         If (mm >= 324001 And mm <= 324014) Then ss = "権利変動"
@@ -47,7 +47,7 @@ Partial Module c_m_04_kaigo
         ' before any question text is built. For example, mm 324017 with com 2 gives "法令制限".
         If com = 2 Then GoTo L1
 
-        cd = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
 
         ' This is a placeholder until a branch at L0 assigns either the answer digits or the page.
         c_24_Taku = "?"
@@ -674,10 +674,9 @@ L0:
         End If
         Siken_naiyouT = Siken_naiyouT & "<BR>　" & vbCrLf
         Siken_naiyouT = Siken_naiyouT & "</p></B></font></body></html>" & vbCrLf
-        ' Every "$oi" in the built page is replaced by the working directory read into cd. This
-        ' has to run after all text is assembled. Because the "@" replacement runs after it, an
+        ' Every "$oi" in the built page is replaced by the working directory. This has to run after all text is assembled. Because the "@" replacement runs after it, an
         ' "@" in the directory path would also become a quote.
-        Siken_naiyouT = Replace(Siken_naiyouT, "$oi", cd, 1, -1, CompareMethod.Binary)
+        Siken_naiyouT = Replace(Siken_naiyouT, "$oi", Work_Dir, 1, -1, CompareMethod.Binary)
         Siken_naiyouT = Replace(Siken_naiyouT, "@", Chr(34), 1, -1, CompareMethod.Binary)
 
         c_24_Taku = Siken_naiyouT

@@ -10,7 +10,7 @@ Partial Module c_m_04_kaigo
     Function c_2010_kaigo_sien(ByVal com As Long, ByVal mm As Long, ByVal St As String) As String
         Dim honmon As String
         Dim p As Long
-        Dim dir As String
+        Dim Work_Dir As String
         ' Each name here is a String array with indices 0 to 5. seidou(0) holds the header line
         ' and seidou(1) the question text. soe(0) to soe(4) hold choices 1 to 5. Index 5 of soe is
         ' never filled, and that empty slot is what ends the choice loops below.
@@ -29,7 +29,7 @@ Partial Module c_m_04_kaigo
             seidou(p) = ""
         Next
         ' This is only used to replace the "$oi" placeholder when the page is built.
-        dir = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
 
         ' Every case follows the same order. It puts the header into seidou(0) and the subject
         ' area into honmon. Then, unless com is 2, it puts the question into seidou(1) and the
@@ -867,7 +867,7 @@ Partial Module c_m_04_kaigo
         ' "$oi" is replaced by the current directory before "@" is turned into a quote. The next
         ' line turns every "@" in the whole page into a quote, including any in the question or
         ' choice text. So "@" cannot appear literally in the data.
-        st1 = Replace(st1, "$oi", dir)
+        st1 = Replace(st1, "$oi", Work_Dir)
         st1 = Replace(st1, "@", """")
         honmon = st1
         ' Only this path stores into Siken_naiyo. Siken_Kotae was already updated above with the

@@ -13,7 +13,7 @@ Partial Module c_m_04_kaigo
 
         Dim J As Long
         ' Holds the process working directory, which replaces "$oi" in the finished page.
-        Dim Folder_Da As String
+        Dim Work_Dir As String
 
         ' The five choices, with index 0 holding choice 1. The bound 5 - 1 gives indexes 0 to 4.
         Dim INT5(5 - 1) As String
@@ -67,7 +67,7 @@ Partial Module c_m_04_kaigo
 
         ' This is the working directory at the time of the call, not the folder of the executable,
         ' so it changes if the process changes its current directory.
-        Folder_Da = System.IO.Directory.GetCurrentDirectory 'フォルダ名
+        Work_Dir = System.IO.Directory.GetCurrentDirectory 'フォルダ名
 
         ' Each branch sets the tag line, the stem and five choices. Each choice starts with "<!
         ' $No $On n ->" for a correct choice or "<! $No $Off n ->" for a wrong one, where n is its
@@ -760,7 +760,7 @@ Partial Module c_m_04_kaigo
 
         ' "$oi" is replaced before "@". This means an "@" in the folder path is also turned into a
         ' double quote.
-        tmp5 = Replace(tmp5, "$oi", Folder_Da)
+        tmp5 = Replace(tmp5, "$oi", Work_Dir)
         ' Every "@" in the page becomes a double quote, including any in the stem or choice text.
         tmp5 = Replace(tmp5, "@", Chr(34))
 

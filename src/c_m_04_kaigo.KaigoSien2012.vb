@@ -16,7 +16,7 @@ Partial Module c_m_04_kaigo
         Dim h2() As String = New String(4) {}
         Dim tempStr As String
         Dim S_Kotae As String
-        Dim now_dir As String
+        Dim Work_Dir As String
         Dim Kubun As String
         Dim wk_i As Long
 
@@ -72,7 +72,7 @@ Partial Module c_m_04_kaigo
 
         ' This is read at call time and replaces any $oi token in the page, so the result depends
         ' on the process working directory.
-        now_dir = System.IO.Directory.GetCurrentDirectory()
+        Work_Dir = System.IO.Directory.GetCurrentDirectory()
 
         ' Each branch fills three things. Str1 gets the header tag: $mon is mm minus 112000, $uN
         ' is the unit 1 to 3, and $Kon is the answer. Str2 gets the question stem. h2 gets five
@@ -643,7 +643,7 @@ Partial Module c_m_04_kaigo
             Kubun = Kubun & "</p></B></font></body></html>" & vbNewLine
             Kubun = Kubun & "<! CUT_3 ->" & vbNewLine
             ' This runs on the whole page, so an $oi inside question text would be replaced too.
-            Kubun = Replace(Kubun, "$oi", now_dir)
+            Kubun = Replace(Kubun, "$oi", Work_Dir)
             ' Every @ on the page becomes a double quote, including any in question text or in the
             ' inserted directory path.
             Kubun = Replace(Kubun, "@", """")
