@@ -121,24 +121,24 @@ Partial Public Class Form1
 
 #Region "問題一覧"
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click 'Go button
-        Dim Sw_t, Sw_1, Sw_k, Sw_Cha, Sw_Btn_1_Go, Sw_Btn_4_PDF As Long
+        Dim Sw_t, Sw_1, Sw_k, Sw_Cha, Sw_n_At, Sw_Off_Max As Long
         Dim W_Mid, W_Top As String
         ReDim Pick_Naiyo(0) '念のため
 
-        Sw_Btn_4_PDF = ListBox3.Items.Count + 1
-        Dim LBc_Seikei(Sw_Btn_4_PDF) As String '出題する問題
+        Sw_Off_Max = ListBox3.Items.Count + 1
+        Dim LBc_Seikei(Sw_Off_Max) As String '出題する問題
         Sw_t = 0 : Dim Sw_Min_3, W_sti As Long :
-        Dim W_Button1 As String
+        Dim W_Item As String
 
-        Dim Sw3, W_Btn_2 As Long
+        Dim Sw3, W_Count As Long
         For Sw_k = 0 To ListBox3.Items.Count - 1 Step 1
-            W_Button1 = ListBox3.Items(Sw_k)
+            W_Item = ListBox3.Items(Sw_k)
             ' Items sorting before "＊", such as those led by the full-width space, are the
             ' deselected groups. Their text after the first ";" is the key to exclude. LBc_Seikei
             ' has one spare slot, so the trailing "" always fits and ends the next loop.
-            If W_Button1 < "＊" Then
-                Sw3 = InStr(W_Button1, ";")
-                LBc_Seikei(Sw_t) = Mid(W_Button1, Sw3 + 1)
+            If W_Item < "＊" Then
+                Sw3 = InStr(W_Item, ";")
+                LBc_Seikei(Sw_t) = Mid(W_Item, Sw3 + 1)
                 Sw_t = Sw_t + 1 : LBc_Seikei(Sw_t) = "" '念のためにクリアー
             End If
         Next Sw_k
@@ -185,8 +185,8 @@ Partial Public Class Form1
             W_arry3(Sw3) = W_arry3(Sw_k)
             If W_arry3(Sw3) = "@end" Then Exit For
             '===========番号削除
-            Sw_Btn_1_Go = InStr(W_arry3(Sw3), "$n")
-            If Sw_Btn_1_Go > 0 Then
+            Sw_n_At = InStr(W_arry3(Sw3), "$n")
+            If Sw_n_At > 0 Then
                 W_arry3(Sw3) = W_arry3(Sw_k) : Sw3 = Sw3 + 1
                 W_Top = W_Top & " " & W_arry3(Sw3)
             End If
@@ -208,8 +208,8 @@ Partial Public Class Form1
             Next Sw_k : ReDim Preserve W_arry3(Sw3 - 1)
         End If
 
-        W_Btn_2 = ListBox1.Tag
-        If Sw3 < W_Btn_2 Then Label1.Text = "該当する問題数が足りません。" & ControlChars.CrLf : Exit Sub
+        W_Count = ListBox1.Tag
+        If Sw3 < W_Count Then Label1.Text = "該当する問題数が足りません。" & ControlChars.CrLf : Exit Sub
         ' Only the first ListBox1.Tag entries after c_Rnd_St are kept.
         c_Rnd_St(W_arry3) : ReDim Preserve W_arry3(CLng(ListBox1.Tag) - 1)
 
@@ -255,7 +255,7 @@ Partial Public Class Form1
         If W_Mid <> "System.Windows.Forms.Button, Text: Go" Then Exit Sub 'PDFの時脱出
         Dim W_log, W_dat_2, W_Sikenn_1 As String
 
-        Sw_Btn_4_PDF = 0 : Dim fs As System.IO.FileStream, sr As System.IO.StreamReader
+        Dim fs As System.IO.FileStream, sr As System.IO.StreamReader
         W_log = System.IO.Directory.GetCurrentDirectory() & "\Kaigo_00_Test_Keltuka.html"
         If Dir(W_log) = "" Then : fs = System.IO.File.Create(W_log) : fs.Close() : End If
         ' 4194304 bytes is 4 MiB. The whole file is read into memory as UTF-8.
