@@ -125,7 +125,7 @@ Partial Public Class Form1
         Dim CM() As String
         Dim xi As Long
         Dim xj As Long
-        Dim wowj As Integer
+        Dim CM_Count As Integer
         Dim xp As Integer
 
         xi = 0
@@ -137,8 +137,8 @@ Partial Public Class Form1
             ' second address. The count token must parse to at least 1.
             xi = Array.IndexOf(CM, "0423ID")
             If xi < 0 Then Exit Sub
-            wowj = Val(CM(xi + 1))
-            xj = c_sec() Mod wowj
+            CM_Count = Val(CM(xi + 1))
+            xj = c_sec() Mod CM_Count
             ' Tag moves from 1 to 2 before navigating. The next DocumentCompleted then reads the
             ' chosen page as an offset list instead of choosing again.
             WebBrowser2.Tag = 2
@@ -201,7 +201,7 @@ Partial Public Class Form1
         Dim CM() As String
         Dim xi As Long
         Dim xj As Long
-        Dim wowj As Integer
+        Dim CM_Count As Integer
         Dim xp As Integer
 
         xi = 0
@@ -212,8 +212,8 @@ Partial Public Class Form1
             CM = Split(SM, "#", -1)
             xi = Array.IndexOf(CM, "04233ID")
             If xi < 0 Then Exit Sub
-            wowj = Val(CM(xi + 1))
-            xj = c_sec() Mod wowj
+            CM_Count = Val(CM(xi + 1))
+            xj = c_sec() Mod CM_Count
             WebBrowser3.Tag = 2
             xi = xi + 2
             WebBrowser3.Navigate(CM(xi + xj))
